@@ -370,8 +370,12 @@ Module basFileListCSV
             Next
 
             PutLog(wkMsg, infSetting.bolPutLogFile)
-            Call StartFileListCSVEnum(infSetting, wkLog, wkParaExt, wkTopCount, _
-                wkSize, wkUTF8)
+            If wkExcept = True Then
+                Call StartFileListCSVEnumXD(infSetting, wkLog, wkParaXD, wkSize)
+            Else
+                Call StartFileListCSVEnum(infSetting, wkLog, wkParaExt, wkTopCount, _
+                    wkSize, wkUTF8)
+            End If
         End If
 
         ' Old logs are removed only when the retention value is above 0. The folder is created
@@ -627,21 +631,26 @@ Module basFileListCSV
                         Try
                             'フォルダが存在しない場合そのままスルーするため
                             'インデント３
-                            wkEnumFolderS = _
+                            wkEnumFolderS = {wkFolderName}.Concat( _
                                 IO.Directory.EnumerateDirectories(wkFolderName, _
-                                "*", System.IO.SearchOption.TopDirectoryOnly)
+                                "*", System.IO.SearchOption.TopDirectoryOnly))
 
                             For Each wkFolderNameS In wkEnumFolderS
                                 'インデント3開始
                                 Try
-                                    ' AllDirectories yields every folder at any depth below
-                                    ' wkFolderNameS, but not wkFolderNameS itself. An inaccessible
-                                    ' folder met during enumeration throws out of the For Each.
-                                    ' The Catch below then logs "Error Sub" and moves on to the
-                                    ' next wkFolderNameS.
-                                    wkEnumFolder_L = _
-                                        IO.Directory.EnumerateDirectories(wkFolderNameS, _
-                                        "*", System.IO.SearchOption.AllDirectories)
+                                    ' wkFolderNameS itself comes first, then every folder at
+                                    ' any depth below it. The top folder stands first among
+                                    ' wkEnumFolderS and gives only its own files, so each file
+                                    ' is listed once. An inaccessible folder met during
+                                    ' enumeration throws out of the For Each. The Catch below
+                                    ' then logs "Error Sub" and moves on to the next
+                                    ' wkFolderNameS.
+                                    wkEnumFolder_L = {wkFolderNameS}
+                                    If wkFolderNameS <> wkFolderName Then
+                                        wkEnumFolder_L = wkEnumFolder_L.Concat( _
+                                            IO.Directory.EnumerateDirectories(wkFolderNameS, _
+                                            "*", System.IO.SearchOption.AllDirectories))
+                                    End If
 
                                     For Each wkFolderNameL In wkEnumFolder_L
                                         '-------------------------------------------------
@@ -793,44 +802,7 @@ Module basFileListCSV
     ''' </summary>
     Private Function SetFileInfo(ByVal objF As System.IO.FileInfo) As basFile.pinfFile
 
-        Dim infF As New basFile.pinfFile
-        Dim wkFolderInRoot As Integer = 0
-        Dim wkP1 As String = ""
-        Dim wkP2 As String = ""
-
-
-        infF.FullName = objF.FullName
-        infF.Size = objF.Length
-        infF.Name = objF.Name
-        infF.DateAccess = objF.LastAccessTime
-        infF.DateCreate = objF.CreationTime
-        infF.DateWrite = objF.LastWriteTime
-        infF.IsReadOnly = objF.IsReadOnly
-        infF.Attributes = objF.Attributes
-        If basComm.IsNull(objF.Extension, True) = False Then
-            infF.Extend = LCase(objF.Extension)
-            If Left(infF.Extend, 1) = "." Then
-                infF.Extend = Mid(infF.Extend, 2)
-            End If
-        Else
-            infF.Extend = ""
-        End If
-
-        infF.Folder = basFile.pGetFilePathName2PathNameNet(infF.FullName)
-
-        'スペースの要素がはいっているので、ドライブ名を抜く
-        wkP2 = System.IO.Path.GetPathRoot(infF.FullName)
-        ' Replace removes every occurrence of the root text. Normally that is only the leading
-        ' "C:\", which leaves the path below the root.
-        wkP1 = infF.FullName.Replace(wkP2, "")
-        wkFolderInRoot = wkP1.IndexOf("\")
-        If wkFolderInRoot = -1 Then
-            infF.FolderTop = wkP2
-        Else
-            infF.FolderTop = wkP2 & wkP1.Substring(0, wkFolderInRoot)
-        End If
-
-        Return infF
+        Return basFile.pGetFileInfo(objF.FullName, False, True)
 
     End Function
     ''' <summary>
