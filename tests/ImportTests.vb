@@ -26,8 +26,9 @@ Public Class ImportTests
         File.WriteAllLines(Path.Combine(mFolder, name), lines, ConsoleRun.SJIS)
     End Sub
 
-    Private Shared Function Query(sql As String) As String()
-        Using cn As New SqliteConnection("Data Source=" & MdbFile), cmd = cn.CreateCommand()
+    ''' <summary>Rows of the .mdb, or with server of the MariaDB that stands in for SQL Server.</summary>
+    Private Shared Function Query(sql As String, Optional server As Boolean = False) As String()
+        Using cn As Data.Common.DbConnection = If(server, New MySqlConnector.MySqlConnection(ServerLogin("filelist")), New SqliteConnection("Data Source=" & MdbFile)), cmd = cn.CreateCommand()
             cn.Open()
             cmd.CommandText = sql
             Dim rows As New List(Of String)
@@ -42,8 +43,21 @@ Public Class ImportTests
         End Using
     End Function
 
-    Private Sub Import(deleteImported As Boolean)
+    Private Shared Function ServerLogin(password As String) As String
+        Return "Server=127.0.0.1;Database=repFileListCSV;User ID=filelist;Password=" & password
+    End Function
+
+    ''' <summary>Ticks the SQL Server box and types the panel's login.</summary>
+    Private Shared Sub TypeServerLogin(w As WindowRun, password As String)
+        w.Ctl(Of CheckBox)("ChkSQLServer").Checked = True
+        For Each wkText In {"TxtIP|127.0.0.1", "TxtDataBase|repFileListCSV", "TxtUser|filelist", "TxtPassword|" & password}
+            w.Ctl(Of TextBox)(wkText.Split("|"c)(0)).Text = wkText.Split("|"c)(1)
+        Next
+    End Sub
+
+    Private Sub Import(deleteImported As Boolean, Optional server As Boolean = False)
         Using w As New WindowRun(clearSettings:=True)
+            If server Then TypeServerLogin(w, "filelist")
             w.Ctl(Of CheckBox)("ChkDeleteImport").Checked = deleteImported
             w.Invoke("ImportFileListCSVToMDB", mFolder)
         End Using
@@ -51,6 +65,8 @@ Public Class ImportTests
 
     <Fact>
     Public Sub ImportsEveryListOfTheFolder()
+        Dim logPath = Path.Combine(WindowRun.AppPath, "log")
+        If Directory.Exists(logPath) Then Directory.Delete(logPath, True)
         Import(True)
 
         Assert.Equal({"PC01|C|C:\Data\a.txt|a.txt|txt|10|2024/02/03|2024|PC01_filelist.csv", "PC01|C|C:\Data\b.zzz|b.zzz|zzz|20|2024/01/02|2024|PC01_filelist.csv"},
@@ -59,7 +75,7 @@ Public Class ImportTests
         Assert.Equal({"PC01_filelist.csv|4", "PC01_top_filelist.csv|3"},
                      Query("SELECT 取込ファイル名, ファイル数 FROM LOG_FILELIST").Select(Function(r) Path.GetFileName(r)).OrderBy(Function(r) r).ToArray())
         Assert.Equal({"txt|テキスト", "zzz|"}, Query("SELECT 拡張子, 分類名 FROM M_EXTEND ORDER BY 拡張子"))
-        Assert.Equal(2, Directory.GetFiles(Path.Combine(WindowRun.AppPath, "log"), "PC01_*.log").Length)
+        Assert.Equal(2, Directory.GetFiles(logPath, "PC01_*.log").Length)
     End Sub
 
     <Fact>
@@ -84,5 +100,31 @@ Public Class ImportTests
             Assert.Equal(-1, CInt(GetType(lorlaLio.frmFileListCSVimport).GetMethod("MDBConnect", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(w.Form, args)))
             Assert.StartsWith("データベースに接続できませんでした.", CStr(args(0)))
         End Using
+    End Sub
+
+    <Fact>
+    Public Sub ConnectShowsOkAndSavesTheLoginOrShowsError()
+        Dim saved = Path.Combine(WindowRun.SettingPath, "lorlaLio_frmFileListCSVimportSQLServer.ini")
+        For Each wkPassword In {"wrong", "filelist"}
+            Using w As New WindowRun(clearSettings:=True)
+                TypeServerLogin(w, wkPassword)
+                w.Ctl(Of Button)("CmdConnectTest").PerformClick()
+                Assert.Equal(wkPassword = "filelist", w.Ctl(Of Label)("lblConnectOK").Visible)
+                Assert.Equal(wkPassword <> "filelist", w.Ctl(Of Label)("lblConnectNG").Visible)
+                Assert.Equal(wkPassword = "filelist", File.Exists(saved))
+            End Using
+        Next
+        Assert.Contains("CONNECT_OK:True", File.ReadAllText(saved))
+    End Sub
+
+    <Fact>
+    Public Sub WithTheBoxTickedTheImportGoesToTheServer()
+        Query("DELETE FROM T_FILELIST; DELETE FROM T_FOLDER; DELETE FROM LOG_FILELIST;", server:=True)
+        Import(True, server:=True)
+
+        Assert.Equal({"a.txt|10", "b.zzz|20"}, Query("SELECT ファイル名, ファイルサイズ FROM T_FILELIST ORDER BY ファイル名", server:=True))
+        Assert.Equal({"2024/05/06|PC01|C:\Data|2"}, Query("SELECT 調査日, コンピュータ名, フォルダ名, ファイル数 FROM T_FOLDER", server:=True))
+        Assert.Equal({"1", "2"}, Query("SELECT AUTO_ID FROM LOG_FILELIST ORDER BY AUTO_ID", server:=True))
+        Assert.Empty(Query("SELECT * FROM LOG_FILELIST"))
     End Sub
 End Class

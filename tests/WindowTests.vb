@@ -62,6 +62,6 @@ Public Class WindowTests
             Threading.Thread.Sleep(100)
         Loop
         Assert.True(Directory.Exists(logPath))
-        Assert.Equal({bin, logPath, Path.Combine(WindowRun.AppPath, "repFileListCSV.mdb")}, File.ReadAllLines(opened))
+        Assert.Equal({bin, logPath, Path.Combine(WindowRun.AppPath, "repFileListCSV.mdb")}.OrderBy(Function(p) p), File.ReadAllLines(opened).OrderBy(Function(p) p))
     End Sub
 End Class

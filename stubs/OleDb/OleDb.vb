@@ -1,6 +1,7 @@
 ' Stand-in for the OLE DB providers (System.Data.OleDb): Mono has no OLE DB. It holds only the
 ' members the import window calls and hands the statements on: for the Jet/ACE provider, the .mdb
-' named by Data Source is opened as a SQLite database.
+' named by Data Source is opened as a SQLite database; for SQL Server (Initial Catalog given), the
+' server, database and login go to MariaDB, and the statements go as they are written.
 Imports System.Data.Common
 Imports System.Text.RegularExpressions
 
@@ -14,10 +15,18 @@ Namespace Global.System.Data.OleDb
         Implements IDisposable
 
         Friend Inner As DbConnection
+        Private ReadOnly mSQLite As Boolean
 
         Public Sub New(connectionString As String)
             Dim wkBuilder As New DbConnectionStringBuilder With {.ConnectionString = connectionString}
-            Inner = New Microsoft.Data.Sqlite.SqliteConnection("Data Source=" & CStr(wkBuilder("Data Source")) & ";Mode=ReadWrite")
+            mSQLite = Not wkBuilder.ContainsKey("Initial Catalog")
+            If mSQLite Then
+                Inner = New Microsoft.Data.Sqlite.SqliteConnection("Data Source=" & CStr(wkBuilder("Data Source")) & ";Mode=ReadWrite")
+            Else
+                Inner = New MySqlConnector.MySqlConnection(New MySqlConnector.MySqlConnectionStringBuilder With {
+                    .Server = CStr(wkBuilder("Data Source")), .Database = CStr(wkBuilder("Initial Catalog")),
+                    .UserID = CStr(wkBuilder("User ID")), .Password = CStr(wkBuilder("Password"))}.ConnectionString)
+            End If
         End Sub
 
         Public Sub Open()
@@ -37,6 +46,7 @@ Namespace Global.System.Data.OleDb
         ''' and Access's UPDATE … INNER JOIN … SET becomes UPDATE … SET … FROM.
         ''' </summary>
         Friend Function Translate(strSQL As String) As String
+            If Not mSQLite Then Return strSQL
             Dim wkIndex As Integer = -1
             strSQL = Regex.Replace(strSQL, "'[^']*'|\?", Function(m)
                                                             If m.Value <> "?" Then Return m.Value
@@ -51,9 +61,9 @@ Namespace Global.System.Data.OleDb
             Return "UPDATE " & wkJoin.Groups(1).Value & " AS " & wkJoin.Groups(2).Value & " SET " & wkSet & " FROM " & wkJoin.Groups(3).Value & " WHERE " & wkWhere
         End Function
 
-        ''' <summary>DateTime values go in the program's own yyyy/MM/dd[ HH:mm:ss] text.</summary>
+        ''' <summary>For SQLite, DateTime values go in the program's own yyyy/MM/dd[ HH:mm:ss] text.</summary>
         Friend Function ToValue(objValue As Object) As Object
-            If TypeOf objValue Is DateTime Then
+            If mSQLite AndAlso TypeOf objValue Is DateTime Then
                 Dim wkDate As DateTime = CType(objValue, DateTime)
                 Return wkDate.ToString(If(wkDate.TimeOfDay = TimeSpan.Zero, "yyyy/MM/dd", "yyyy/MM/dd HH:mm:ss"))
             End If
