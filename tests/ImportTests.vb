@@ -92,6 +92,15 @@ Public Class ImportTests
     End Sub
 
     <Fact>
+    Public Sub StopLeavesEachListAfterItsHeader()
+        Using w As New WindowRun(clearSettings:=True)
+            GetType(lorlaLio.frmFileListCSVimport).GetField("mbolStop", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).SetValue(w.Form, True)
+            w.Invoke("ImportFileListCSVToMDB", mFolder)
+        End Using
+        Assert.Empty(Query("SELECT * FROM T_FILELIST; SELECT * FROM T_FOLDER; SELECT * FROM LOG_FILELIST"))
+    End Sub
+
+    <Fact>
     Public Sub WithNoMdbTheConnectionFailsWithItsMessage()
         SqliteConnection.ClearAllPools()
         File.Delete(MdbFile)
