@@ -33,16 +33,18 @@ Public Class ConsoleRun
             "調査結果ファイルの日付あり:" & dateAdd & vbCrLf & "調査結果ファイルの時間あり:" & timeAdd & vbCrLf)
     End Sub
 
-    Public Sub Run(ParamArray args() As String)
+    ''' <summary>Runs the program and returns the log it printed on the console.</summary>
+    Public Function Run(ParamArray args() As String) As String
         ' Mono splits the argument line as a shell does, so a backslash is doubled to stay one.
         Dim psi As New ProcessStartInfo("mono", "melraZo.exe " & String.Join(" ", args).Replace("\", "\\")) With {
-            .WorkingDirectory = Folder, .UseShellExecute = False, .RedirectStandardOutput = True}
+            .WorkingDirectory = Folder, .UseShellExecute = False, .RedirectStandardOutput = True,
+            .StandardOutputEncoding = Text.Encoding.UTF8}
         psi.EnvironmentVariables("LANG") = "C.UTF-8"
         Using p As Process = Process.Start(psi)
-            p.StandardOutput.ReadToEnd()
+            Run = p.StandardOutput.ReadToEnd()
             p.WaitForExit()
         End Using
-    End Sub
+    End Function
 
     ''' <summary>The rows of a list written by the program, each split at its tabs.</summary>
     Public Function ReadCsv(name As String, Optional enc As Text.Encoding = Nothing) As String()()

@@ -12,11 +12,15 @@ Public Class ConsoleTests
     Public Sub DriveListsEveryFileOnceIntoTheNamedFile()
         Dim r As New ConsoleRun
         r.AddFile("C", "root.txt") : r.AddFile("C", "Data/a.txt", "aa") : r.AddFile("C", "Data/sub/b.txt") : r.AddFile("C", "Data/sub/deep/c.txt")
-        r.Run("DRIVE:C", "FILE:out")
+        r.AddFile("C", "Other/o.txt") : r.AddFile("D", "Music/m.txt")
+        Dim log = r.Run("DRIVE:CD", "FILE:out")
 
         Dim rows = r.ReadCsv("out.csv")
         Assert.Equal("コンピュータ名", rows(0)(0))
-        Assert.Equal({"a.txt", "b.txt", "c.txt", "root.txt"}, Names(rows))
+        Assert.Equal({"a.txt", "b.txt", "c.txt", "m.txt", "o.txt", "root.txt"}, Names(rows))
+        Assert.Contains("ドライブ名 :C ファイル数:5" & Environment.NewLine, log)
+        Assert.Contains("ドライブ名 :D ファイル数:1" & Environment.NewLine, log)
+        Assert.Contains("総ファイル数:6" & Environment.NewLine, log)
         Dim a = rows.Single(Function(c) c(3) = "a.txt")
         Assert.Equal(13, a.Length)
         Assert.Equal({ConsoleRun.Comp, "C", "txt", "2", "False"}, {a(0), a(1), a(6), a(7), a(12)})
@@ -36,29 +40,37 @@ Public Class ConsoleTests
     Public Sub TopCountWritesCountRowsAndSizeAddsTheirSizes()
         Dim r As New ConsoleRun
         r.AddFile("C", "root.txt") : r.AddFile("C", "Data/a.txt") : r.AddFile("C", "Data/sub/b.txt", "bbb")
-        r.Run("DRIVE:C", "FILE:top", "/TOPCOUNT")
-        r.Run("DRIVE:C", "FILE:size", "/TOPCOUNT", "/SIZE")
+        Directory.CreateDirectory(Path.Combine(r.Folder, "C:\", "Empty"))
+        Dim log = r.Run("DRIVE:C", "FILE:top", "/TOPCOUNT") & r.Run("DRIVE:C", "FILE:size", "/TOPCOUNT", "/SIZE")
 
         Dim top = r.ReadCsv("top.csv")
         Assert.All(top, Sub(c) Assert.Equal(6, c.Length))
-        Assert.Equal({"3", "1"}, {top.Last()(3), top.Last()(5)})
+        Dim topRows = top.Skip(1).ToDictionary(Function(c) Path.GetFileName(c(2)), Function(c) c(3) & "/" & c(5))
+        Assert.Equal({"0/1", "2/1"}, {topRows("Empty"), topRows("sub")})
         Dim size = r.ReadCsv("size.csv")
         Assert.All(size, Sub(c) Assert.Equal(7, c.Length))
-        Assert.Equal({"3", "4"}, {size.Last()(3), size.Last()(4)})
+        Dim sizeRows = size.Skip(1).ToDictionary(Function(c) Path.GetFileName(c(2)), Function(c) c(3) & "/" & c(4))
+        Assert.Equal({"0/0", "2/4"}, {sizeRows("Empty"), sizeRows("sub")})
+        Assert.Contains("ドライブ名 :C ファイル数:3" & Environment.NewLine, log)
+        Assert.Contains("ドライブ名 :C ファイル数:3 ファイルサイズ:5" & Environment.NewLine, log)
+        Assert.Contains("総ファイル数:3総ファイルサイズ:5" & Environment.NewLine, log)
     End Sub
 
     <Fact>
     Public Sub TopCountWithXDLeavesTheNamedFoldersOut()
         Dim r As New ConsoleRun
-        r.AddFile("C", "Data/keep/k1.txt") : r.AddFile("C", "Data/keep/in/k2.txt")
+        r.AddFile("C", "Data/keep/k1.txt") : r.AddFile("C", "Data/keep/in/k2.txt", "yy")
         r.AddFile("C", "Data/Skip/s.txt") : r.AddFile("C", "Other/o.txt") : r.AddFile("C", "Other/sub/o.txt")
-        r.Run("DRIVE:C", "FILE:xd", "/TOPCOUNT", "XD:skip\other")
+        r.AddFile("D", "Music/live/m.txt", "zzzz")
+        Dim log = r.Run("DRIVE:CD", "FILE:xd", "/TOPCOUNT", "/SIZE", "XD:skip\other")
 
-        Dim rows = r.ReadCsv("xd.csv").Skip(1).ToDictionary(Function(c) Path.GetFileName(c(2)), Function(c) c(3) & "/" & c(5))
-        Assert.Equal("2/0", rows("keep"))
-        Assert.Equal("0/0", rows("Skip"))
-        Assert.Equal("2/1", rows("Data"))
+        Dim rows = r.ReadCsv("xd.csv").Skip(1).ToDictionary(Function(c) Path.GetFileName(c(2)), Function(c) c(3) & "/" & c(4) & "/" & c(6))
+        Assert.Equal("2/3/0", rows("keep"))
+        Assert.Equal("0/0/0", rows("Skip"))
+        Assert.Equal("2/3/1", rows("Data"))
+        Assert.Equal("1/4/1", rows("Music"))
         Assert.False(rows.ContainsKey("Other") OrElse rows.ContainsKey("sub"))
+        Assert.Contains("総ファイル数:3 総ファイルサイズ:7" & Environment.NewLine, log)
     End Sub
 
     <Fact>

@@ -582,7 +582,8 @@ Module basFileListCSV
                 wkFName = IO.Directory.GetFiles(strDriveList(wkDrive) & ":\", "*", System.IO.SearchOption.TopDirectoryOnly)
                 Try
                     ' Files in the drive root are counted whether or not they match EXT.
-                    wkFileNum = wkFName.Length
+                    wkDriveNumTotal = wkFName.Length
+                    wkFileNumAll = wkFileNumAll + wkFName.Length
                     For wkFile = 0 To wkFName.Length - 1
                         wkFlg = False
                         infF = basFile.pGetFileInfo(wkFName(wkFile), False, True)
@@ -623,6 +624,7 @@ Module basFileListCSV
                 Try
                     For Each wkFolderName In wkEnumFolder
                         wkFileNumExt = 0
+                        wkFileNum = 0
                         wkSizeD = 0
                         'インデント2
                         wkMsg = " フォルダ名     " & wkFolderName.ToString
@@ -756,7 +758,7 @@ Module basFileListCSV
                             wkMsg = "   -拡張子指定  " & basComm.pAddRightSpace(wkFolderName.ToString, 20) & " ファイル数:" & basComm.pAddLeftSpace(wkFileNumExt.ToString("#,##0"), 10)
                             PutLog(wkMsg, infSetting.bolPutLogFile)
                         End If
-                        wkSizeF = wkSizeF + wkSizeFT
+                        wkSizeF = wkSizeF + wkSizeD
                     Next wkFolderName
                 Catch ex As Exception
                     wkMsg = " Error:" & ex.Message
@@ -948,7 +950,7 @@ Module basFileListCSV
                 Try
                     For Each wkFolderName In wkEnumFolder
                         wkFileNumAll = 0
-                        wkSizeD = 0
+                        wkSizeF = 0
                         wkExcept = False
 
                         'サブ除外フォルダの場合、処理を行わない
@@ -977,6 +979,7 @@ Module basFileListCSV
                                     "*", System.IO.SearchOption.TopDirectoryOnly)
                                 For Each wkFolderNameDup In wkEnumFolderDup
                                     wkFileNum = 0
+                                    wkSizeD = 0
                                     wkFolderNum = 0
                                     wkExcept = False
                                     If wkExceptParaLast = -1 Then
@@ -1063,7 +1066,7 @@ Module basFileListCSV
             If bolSize = False Then
                 wkMsg = "総ファイル数:" & wkDriveNum.ToString("#,##0")
             Else
-                wkMsg = "総ファイル数:" & wkDriveNum.ToString("#,##0") & " 総ファイルサイズ:" & wkSizeFT.ToString("#,##0")
+                wkMsg = "総ファイル数:" & wkDriveNum.ToString("#,##0") & " 総ファイルサイズ:" & wkSizeAll.ToString("#,##0")
             End If
             PutLog(wkMsg, infSetting.bolPutLogFile)
             wkSW.Close()
