@@ -8,6 +8,11 @@ Public Class ConsoleTests
         Return rows.Skip(1).Select(Function(c) c(3)).OrderBy(Function(n) n).ToArray()
     End Function
 
+    ''' <summary>A count list's rows by folder name, each the given columns joined by "/".</summary>
+    Private Shared Function Counts(rows As String()(), ParamArray cols() As Integer) As Dictionary(Of String, String)
+        Return rows.Skip(1).ToDictionary(Function(c) Path.GetFileName(c(2)), Function(c) String.Join("/", cols.Select(Function(i) c(i))))
+    End Function
+
     <Fact>
     Public Sub DriveListsEveryFileOnceIntoTheNamedFile()
         Dim r As New ConsoleRun
@@ -45,11 +50,11 @@ Public Class ConsoleTests
 
         Dim top = r.ReadCsv("top.csv")
         Assert.All(top, Sub(c) Assert.Equal(6, c.Length))
-        Dim topRows = top.Skip(1).ToDictionary(Function(c) Path.GetFileName(c(2)), Function(c) c(3) & "/" & c(5))
+        Dim topRows = Counts(top, 3, 5)
         Assert.Equal({"0/1", "2/1"}, {topRows("Empty"), topRows("sub")})
         Dim size = r.ReadCsv("size.csv")
         Assert.All(size, Sub(c) Assert.Equal(7, c.Length))
-        Dim sizeRows = size.Skip(1).ToDictionary(Function(c) Path.GetFileName(c(2)), Function(c) c(3) & "/" & c(4))
+        Dim sizeRows = Counts(size, 3, 4)
         Assert.Equal({"0/0", "2/4"}, {sizeRows("Empty"), sizeRows("sub")})
         Assert.Contains("ドライブ名 :C ファイル数:3" & Environment.NewLine, log)
         Assert.Contains("ドライブ名 :C ファイル数:3 ファイルサイズ:5" & Environment.NewLine, log)
@@ -64,7 +69,7 @@ Public Class ConsoleTests
         r.AddFile("D", "Music/live/m.txt", "zzzz")
         Dim log = r.Run("DRIVE:CD", "FILE:xd", "/TOPCOUNT", "/SIZE", "XD:skip\other")
 
-        Dim rows = r.ReadCsv("xd.csv").Skip(1).ToDictionary(Function(c) Path.GetFileName(c(2)), Function(c) c(3) & "/" & c(4) & "/" & c(6))
+        Dim rows = Counts(r.ReadCsv("xd.csv"), 3, 4, 6)
         Assert.Equal("2/3/0", rows("keep"))
         Assert.Equal("0/0/0", rows("Skip"))
         Assert.Equal("2/3/1", rows("Data"))
