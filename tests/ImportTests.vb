@@ -92,6 +92,22 @@ Public Class ImportTests
     End Sub
 
     <Fact>
+    Public Sub AListHeldOpenByItsWriterIsImportedWhenNoLogCanBeWritten()
+        Dim logPath = Path.Combine(WindowRun.AppPath, "log")
+        If Directory.Exists(logPath) Then Directory.Delete(logPath, True)
+        File.WriteAllText(logPath, "")
+        Try
+            Using writer = File.Open(Path.Combine(mFolder, "PC01_filelist.csv"), FileMode.Open, FileAccess.ReadWrite, FileShare.Read)
+                Import(True)
+            End Using
+        Finally
+            File.Delete(logPath)
+        End Try
+        Assert.Equal(2, Query("SELECT * FROM T_FILELIST").Length)
+        Assert.Equal(1, Query("SELECT * FROM T_FOLDER").Length)
+    End Sub
+
+    <Fact>
     Public Sub StopLeavesEachListAfterItsHeader()
         Using w As New WindowRun(clearSettings:=True)
             GetType(lorlaLio.frmFileListCSVimport).GetField("mbolStop", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).SetValue(w.Form, True)

@@ -24,7 +24,7 @@ Public Class WindowTests
     End Sub
 
     <Fact>
-    Public Sub SavedSqlServerSettingsComeBackWithThePasswordInBase64()
+    Public Sub SavedSqlServerSettingsComeBackWithThePasswordProtected()
         Using w As New WindowRun(clearSettings:=True)
             w.Ctl(Of CheckBox)("ChkSQLServer").Checked = True
             w.Ctl(Of TextBox)("TxtIP").Text = "127.0.0.1"
@@ -33,7 +33,8 @@ Public Class WindowTests
             w.Invoke("GetSaveFormSettingSQLServer", WindowRun.GetSave(1))
         End Using
         Dim saved = File.ReadAllText(Path.Combine(WindowRun.SettingPath, "lorlaLio_frmFileListCSVimportSQLServer.ini"))
-        Assert.Contains("PASSWORD:" & Convert.ToBase64String(System.Text.Encoding.UTF8.GetBytes("pässwörd")), saved)
+        Assert.Matches("PASSWORD:[A-Za-z0-9+/=]{40,}", saved)
+        Assert.DoesNotContain("PASSWORD:" & Convert.ToBase64String(System.Text.Encoding.UTF8.GetBytes("pässwörd")), saved)
         Using w As New WindowRun
             Assert.True(w.Ctl(Of Panel)("PanSQLServer").Enabled)
             Assert.Equal({"127.0.0.1", "repFileListCSV", "sa", "pässwörd"},

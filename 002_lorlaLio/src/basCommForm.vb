@@ -2,7 +2,7 @@ Option Explicit On
 
 ''' <summary>
 ''' The window helpers the import form calls: saved position, buttons and labels, the folder
-''' dialog, Explorer, the settings folder, Base64 and the database connections.
+''' dialog, Explorer, the settings folder, the sealed password and the database connections.
 ''' </summary>
 Module basCommForm
 
@@ -92,16 +92,19 @@ Module basCommForm
 		Process.Start("explorer.exe", strPath)
 	End Sub
 
-	''' <summary>Base64 of the text's bytes in the named encoding.</summary>
-	Public Function pBase64Encord(strText As String, strEncoding As String) As String
-		Return Convert.ToBase64String(System.Text.Encoding.GetEncoding(strEncoding).GetBytes(strText))
+	''' <summary>
+	''' The text sealed for the current Windows user (DPAPI) from its UTF-8 bytes, as Base64, so a
+	''' password in a settings file cannot be read back by anyone else.
+	''' </summary>
+	Public Function pProtectBase64(strText As String) As String
+		Return Convert.ToBase64String(System.Security.Cryptography.ProtectedData.Protect(System.Text.Encoding.UTF8.GetBytes(strText), Nothing, System.Security.Cryptography.DataProtectionScope.CurrentUser))
 	End Function
 
-	''' <summary>The text back from pBase64Encord; "" when it is not Base64.</summary>
-	Public Function pBase64Decord(strBase64 As String, strEncoding As String) As String
+	''' <summary>The text back from pProtectBase64; "" when it cannot be unsealed (another user, or not sealed).</summary>
+	Public Function pUnprotectBase64(strBase64 As String) As String
 		Try
-			Return System.Text.Encoding.GetEncoding(strEncoding).GetString(Convert.FromBase64String(strBase64))
-		Catch ex As FormatException
+			Return System.Text.Encoding.UTF8.GetString(System.Security.Cryptography.ProtectedData.Unprotect(Convert.FromBase64String(strBase64), Nothing, System.Security.Cryptography.DataProtectionScope.CurrentUser))
+		Catch ex As Exception When TypeOf ex Is FormatException OrElse TypeOf ex Is System.Security.Cryptography.CryptographicException
 			Return ""
 		End Try
 	End Function

@@ -53,6 +53,7 @@ Public Class frmFileListCSVimport
       Me.Close()
 
       Me.Dispose()
+      Exit Sub
     End If
 
     Call pGetSaveFormSetting(eGetSave.eGet, Me, False, False, True, False, False, False, False)
@@ -384,9 +385,8 @@ Public Class frmFileListCSVimport
               Case "IPADDRESS:" : Me.TxtIP.Text = strVal
               Case "DATABASE:" : Me.TxtDataBase.Text = strVal
               Case "USER:" : Me.TxtUser.Text = strVal
-              ' The password is kept as Base64 of its UTF-8 bytes, so reading and writing must use
-              ' the same encoding.
-              Case "PASSWORD:" : Me.TxtPassword.Text = pBase64Decord(strVal, "UTF-8")
+              ' The password is kept sealed for the current user, as pProtectBase64 writes it.
+              Case "PASSWORD:" : Me.TxtPassword.Text = pUnprotectBase64(strVal)
               Case "CONNECT_OK:" : Me.lblConnectOK.Visible = bolChk
               Case "CONNECT_NG:" : Me.lblConnectNG.Visible = bolChk
             End Select
@@ -423,7 +423,7 @@ Public Class frmFileListCSVimport
         objWriter.WriteLine("IPADDRESS:" & Me.TxtIP.Text)
         objWriter.WriteLine("DATABASE:" & Me.TxtDataBase.Text)
         objWriter.WriteLine("USER:" & Me.TxtUser.Text)
-        objWriter.WriteLine("PASSWORD:" & pBase64Encord(Me.TxtPassword.Text, "UTF-8"))
+        objWriter.WriteLine("PASSWORD:" & pProtectBase64(Me.TxtPassword.Text))
         objWriter.WriteLine("CONNECT_OK:" & Me.lblConnectOK.Visible.ToString)
         objWriter.WriteLine("CONNECT_NG:" & Me.lblConnectNG.Visible.ToString)
 
@@ -541,6 +541,7 @@ Public Class frmFileListCSVimport
     Dim strFERRFolder As String = pAdd_PathFile(pGetAppPath, "log")
     Dim strFERRFileName As String = ""
     Dim srHistory As StreamWriter = Nothing
+    Dim srFile As StreamReader = Nothing
     Dim datFile As Date = Now()
 
     Dim datFileLastUpdate As Date = Now()
@@ -636,8 +637,8 @@ Public Class frmFileListCSVimport
               strImportFileName = pGetFilePathName2FileNameNet((aryFile(fileno)))
               strImportFileName = strImportFileName.Replace("'", "’")
 
-              Dim fsFile As Stream = New FileStream(strImportFile, FileMode.Open)
-              Dim srFile As New StreamReader(fsFile, System.Text.Encoding.GetEncoding("Shift-JIS"))
+              Dim fsFile As Stream = New FileStream(strImportFile, FileMode.Open, FileAccess.Read, FileShare.ReadWrite)
+              srFile = New StreamReader(fsFile, System.Text.Encoding.GetEncoding("Shift-JIS"))
 
               ' dblRowCount also counts the header and the final read that returns Nothing. A
               ' header plus 100 data lines ends at 102, and that figure goes into the log and into
@@ -673,6 +674,7 @@ Public Class frmFileListCSVimport
 
                         strSQL &= " From LOG_FILELIST"
                         strSQL &= " Where 取込ファイル名 = ?"
+                        strSQL &= " Order By AUTO_ID Desc"
 
                         ' The log insert below stores the path with ' replaced by ’, so this
                         ' lookup must apply the same replacement to find it. T_FILELIST receives
@@ -695,18 +697,20 @@ Public Class frmFileListCSVimport
                         End If
                         dataReader.Close()
 
-                        srHistory.WriteLine("")
-                        srHistory.WriteLine("# 調査コンピュータ: " & strComputerName)
-                        srHistory.WriteLine("# リストファイル名: " & strImportFile)
-
-                        If dblSize > 0 Then
+                        If bolChk Then
                           srHistory.WriteLine("")
-                          srHistory.WriteLine("# 前回処理情報")
-                          srHistory.WriteLine("#     処理日      : " & datFileLastUpdate.ToString("yyyy/MM/dd HH:mm:ss"))
-                          srHistory.WriteLine("#     レコード数  : " & dblFileCnt.ToString("#,##0"))
-                        End If
+                          srHistory.WriteLine("# 調査コンピュータ: " & strComputerName)
+                          srHistory.WriteLine("# リストファイル名: " & strImportFile)
 
-                        srHistory.WriteLine("")
+                          If dblSize > 0 Then
+                            srHistory.WriteLine("")
+                            srHistory.WriteLine("# 前回処理情報")
+                            srHistory.WriteLine("#     処理日      : " & datFileLastUpdate.ToString("yyyy/MM/dd HH:mm:ss"))
+                            srHistory.WriteLine("#     レコード数  : " & dblFileCnt.ToString("#,##0"))
+                          End If
+
+                          srHistory.WriteLine("")
+                        End If
 
                         ' With the box unchecked, a file whose size equals the size stored at its
                         ' last import is taken as already done, and its remaining lines are
@@ -716,9 +720,11 @@ Public Class frmFileListCSVimport
                         If Me.ChkDeleteImport.Checked = False Then
                           If dblSize > 0 Then
                             If dblSize = infFile.Size Then
-                              srHistory.WriteLine("")
-                              srHistory.WriteLine("# 処理済み....")
-                              srHistory.WriteLine("")
+                              If bolChk Then
+                                srHistory.WriteLine("")
+                                srHistory.WriteLine("# 処理済み....")
+                                srHistory.WriteLine("")
+                              End If
                               Exit Do
                             End If
                           End If
@@ -891,9 +897,11 @@ Public Class frmFileListCSVimport
                 ' Exit Do leaves only the current file. mbolStop stays set until the run ends, so
                 ' each remaining file stops right after its header line but still gets a log file.
                 If mbolStop Then
-                  srHistory.WriteLine("")
-                  srHistory.WriteLine("#中断しました: " & Now.ToString("yyyy/MM/dd HH:mm:ss"))
-                  srHistory.WriteLine("")
+                  If bolChk Then
+                    srHistory.WriteLine("")
+                    srHistory.WriteLine("#中断しました: " & Now.ToString("yyyy/MM/dd HH:mm:ss"))
+                    srHistory.WriteLine("")
+                  End If
                   Exit Do
                 End If
 
@@ -903,8 +911,9 @@ Public Class frmFileListCSVimport
               Loop While aryStr IsNot Nothing
               srFile.Close()
             Catch ex As Exception
-              ' Any other error ends this file. Only the first error of the whole run is kept as
-              ' the message for LOG_FILELIST.
+              ' Any other error ends this file, and its list is closed. Only the first error of the
+              ' whole run is kept as the message for LOG_FILELIST.
+              If srFile IsNot Nothing Then srFile.Close()
               intErrCount += 1
               Me.lblCountErr.Text = intErrCount.ToString("#,##0")
               Application.DoEvents()
@@ -1007,7 +1016,8 @@ Public Class frmFileListCSVimport
         End If
 
       Catch ex As Exception
-
+        strErrMSG = "ImportFileListCSVToMDB.取込を中断しました." & vbCrLf & " " & ex.Message
+        MessageBox.Show(Me, strErrMSG, "確認", MessageBoxButtons.OK, MessageBoxIcon.Exclamation, MessageBoxDefaultButton.Button1)
       End Try
 
       '拡張子マスタの更新処理
