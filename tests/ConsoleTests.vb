@@ -96,10 +96,22 @@ Public Class ConsoleTests
         r.Run("DRIVE:C")
 
         Dim ini = r.ReadText("melraZo.exe.ini")
+        Assert.Contains("ログファイルの出力:False", ini)
         Assert.Contains("ログファイルの保存期間:31", ini)
         Assert.Contains("調査結果ファイルの日付あり:False", ini)
         Assert.Contains("調査開始:", r.ReadText("logFileListCSV" & ConsoleRun.Comp & ".txt"))
         Assert.Equal({ConsoleRun.Comp & "_filelist.csv"}, r.Files("csv"))
+    End Sub
+
+    <Fact>
+    Public Sub AnIniThatCannotBeWrittenLeavesTheListToRun()
+        Dim r As New ConsoleRun
+        r.AddFile("C", "Data/a.txt")
+        ' A folder in the INI's place stands in for an exe folder the user may not write in.
+        Directory.CreateDirectory(Path.Combine(r.Folder, "melraZo.exe.ini"))
+        Dim log = r.Run("DRIVE:C", "FILE:out")
+        Assert.Equal({"a.txt"}, Names(r.ReadCsv("out.csv")))
+        Assert.Contains("終了しました.", log)
     End Sub
 
     <Fact>

@@ -107,6 +107,7 @@ Module basFileListCSV
           CreateIniSettingFile(wkFileSetting, True, infSetting)
         End If
         infSetting = GetAppIniSetting(wkFileSetting)
+        Dim infSettingIni As minfSetting = infSetting
         infSetting.datStart = Now()
 
         '           引数の説明
@@ -358,7 +359,7 @@ Module basFileListCSV
             End If
             wkMsg = wkMsg & vbCrLf & " 出力ファイルへの日付付与:" & infSetting.bolFileDateAdd.ToString
             PutLog(wkMsg, infSetting.bolPutLogFile)
-            wkMsg = wkMsg & vbCrLf & " 出力ファイルへの時間付与:" & infSetting.bolFileTimeAdd.ToString
+            wkMsg = " 出力ファイルへの時間付与:" & infSetting.bolFileTimeAdd.ToString
             PutLog(wkMsg, infSetting.bolPutLogFile)
 
             For wkA = 0 To wkLog.Length - 1
@@ -388,9 +389,10 @@ Module basFileListCSV
             Call DeleteLogFile(infSetting, wkPath_Log)
         End If
 
-        ' The INI is rewritten on every run from the current settings. Missing keys and the "#"
+        ' The INI is rewritten on every run from the settings as read, so a log setting that is off
+        ' stays off although this run logged to the file beside the exe. Missing keys and the "#"
         ' help lines come back, but any other text added by hand is lost.
-        CreateIniSettingFile(wkFileSetting, False, infSetting)
+        CreateIniSettingFile(wkFileSetting, False, infSettingIni)
 
         ' The elapsed time is reported in whole minutes.
         wkMsg = "終了しました.処理時間 : " & CStr(DateDiff(DateInterval.Minute, infSetting.datStart, Now)) & " 分"
@@ -790,6 +792,7 @@ Module basFileListCSV
             wkSW.Close()
 
         Catch ex As Exception
+            If wkSW IsNot Nothing Then wkSW.Close()
             wkMsg = "StartFileListCSVEnum.でエラーがありました."
             wkMsg = wkMsg & vbCrLf & "ERROR:" & ex.Message
             PutLog(wkMsg, infSetting.bolPutLogFile)
@@ -1072,6 +1075,7 @@ Module basFileListCSV
             wkSW.Close()
 
         Catch ex As Exception
+            If wkSW IsNot Nothing Then wkSW.Close()
             wkMsg = "StartFileListCSVEnumXD.でエラーがありました."
             wkMsg = wkMsg & vbCrLf & "ERROR:" & ex.Message
         End Try
@@ -1283,8 +1287,13 @@ Module basFileListCSV
         Dim wkNumD As Integer = 31
         Dim wkFileDate As Boolean = False
 
-        wkSW = New System.IO.StreamWriter(strFileINI, False, _
-            System.Text.Encoding.GetEncoding("Shift-JIS"))
+        Try
+            wkSW = New System.IO.StreamWriter(strFileINI, False, _
+                System.Text.Encoding.GetEncoding("Shift-JIS"))
+        Catch ex As Exception
+            ' An INI that cannot be written is left as it is, and the run goes on without it.
+            Exit Sub
+        End Try
         If bolDefault = True Then
             infInput.bolPutLogFile = False
             infInput.bolFileDateAdd = False
