@@ -41,7 +41,7 @@ Module basFileListCSV
     ''' </summary>
     Public Const pKEY_DISK_INFO As String = "DISK-INFO"
     Public Const pKEY_DISK_TOTAL As String = "DISK-TOTAL"
-    Public Const pKEY_DISK_REE As String = "DISK-FREE"
+    Public Const pKEY_DISK_FREE As String = "DISK-FREE"
 
     ''' <summary>
     ''' This must be assigned before any PutLog call that writes to a file. PutLog catches a failed
@@ -62,12 +62,12 @@ Module basFileListCSV
         Dim wkMsg As String = ""
 
         Dim wkErr As Boolean = False
-        Dim wkErrMsg() As String = Nothing
-        Dim wkLog() As String = Nothing
+        Dim wkHDDList() As String = Nothing
+        Dim wkDriveList() As String = Nothing
 
         Dim wkArgu() As String
 
-        Dim wkLogNum As Integer = -1
+        Dim wkDriveLast As Integer = -1
         Dim wkParaDrive As String = ""
         Dim wkParaFile As String = ""
         Dim wkParaExt As String = ""
@@ -89,7 +89,7 @@ Module basFileListCSV
         Dim wkCurDrive As String = ""
         Dim wkErrDrive As String = ""
 
-        Dim wkExtPos As Integer = 0
+        Dim wkErrDriveNum As Integer = 0
 
         Dim infSetting As New minfSetting
 
@@ -251,20 +251,20 @@ Module basFileListCSV
             '-------------------------------------------------
             ' 全てのハードディスクドライブを取得
             '-------------------------------------------------
-            wkLog = basFile.pGetHDDDriveList()
-            For wkA = 0 To wkLog.Length - 1
+            wkDriveList = basFile.pGetHDDDriveList()
+            For wkA = 0 To wkDriveList.Length - 1
                 'ドライブ名を中抜き
-                wkLog(wkA) = wkLog(wkA).Substring(0, 1)
+                wkDriveList(wkA) = wkDriveList(wkA).Substring(0, 1)
             Next wkA
-            ' In this branch wkLogNum holds the count of drives, while the other branch holds the
-            ' last index. Later code only compares it with -1, so either meaning works.
-            wkLogNum = wkLog.Length
+            ' In this branch wkDriveLast holds the count of drives, while the other branch holds
+            ' the last index. Later code only compares it with -1, so either meaning works.
+            wkDriveLast = wkDriveList.Length
 
         Else
             '-------------------------------------------------
             ' 設定されているHDDの一覧を取得
             '-------------------------------------------------
-            wkErrMsg = basFile.pGetHDDDriveList()
+            wkHDDList = basFile.pGetHDDDriveList()
 
             '-------------------------------------------------
             '　調査ドライブチェック(指定されているHDDが存在するか？)
@@ -275,29 +275,29 @@ Module basFileListCSV
                 wkExist = False
                 wkCurDrive = wkP.Substring(wkA, 1)
                 '調査対象のドライブがHDDとして存在するかチェック
-                For wkB = 0 To wkErrMsg.Length - 1
-                    If wkErrMsg(wkB).IndexOf(wkCurDrive) > -1 Then
+                For wkB = 0 To wkHDDList.Length - 1
+                    If wkHDDList(wkB).IndexOf(wkCurDrive) > -1 Then
                         wkExist = True
                         Exit For
                     End If
                 Next wkB
                 If wkExist = False Then
                     'HDD一覧に存在しないドライブが指定されている
-                    wkExtPos = wkExtPos + 1
-                    If wkExtPos = 1 Then
+                    wkErrDriveNum = wkErrDriveNum + 1
+                    If wkErrDriveNum = 1 Then
                         wkErrDrive = wkCurDrive
                     Else
                         wkErrDrive = wkErrDrive & "," & wkCurDrive
                     End If
                 Else
-                    wkLogNum = wkLogNum + 1
-                    ReDim Preserve wkLog(wkLogNum)
-                    wkLog(wkLogNum) = wkCurDrive
+                    wkDriveLast = wkDriveLast + 1
+                    ReDim Preserve wkDriveList(wkDriveLast)
+                    wkDriveList(wkDriveLast) = wkCurDrive
                 End If
             Next wkA
 
             ' Rejected letters are only reported. Any accepted letters are still listed.
-            If wkExtPos > 0 Then
+            If wkErrDriveNum > 0 Then
                 wkMsg = "引数で指定されたドライブが無効です." & vbCrLf & "引数:" & wkP & vbCrLf & "無効:" & wkErrDrive
                 PutLog(wkMsg, infSetting.bolPutLogFile)
             End If
@@ -306,15 +306,14 @@ Module basFileListCSV
         '-------------------------------------------------
         ' ファイル一覧の作成開始
         '-------------------------------------------------
-        If wkLogNum > -1 Then
+        If wkDriveLast > -1 Then
             wkMsg = "調査開始:" & Format(infSetting.datStart, "yyyy/MM/dd HH:mm:ss")
             PutLog(wkMsg, infSetting.bolPutLogFile)
             wkMsg = "Version :" & basComm.pGetAppVersion(True)
             PutLog(wkMsg, infSetting.bolPutLogFile)
             wkMsg = "Computer Name :" & basComm.pGetComputerName()
             PutLog(wkMsg, infSetting.bolPutLogFile)
-            Dim wkAdmin As Boolean = basComm.pIsAdministrator
-            If wkAdmin = True Then
+            If basComm.pIsAdministrator = True Then
                 wkMsg = "管理者権限で実行"
                 PutLog(wkMsg, infSetting.bolPutLogFile)
             End If
@@ -362,19 +361,19 @@ Module basFileListCSV
             wkMsg = " 出力ファイルへの時間付与:" & infSetting.bolFileTimeAdd.ToString
             PutLog(wkMsg, infSetting.bolPutLogFile)
 
-            For wkA = 0 To wkLog.Length - 1
+            For wkA = 0 To wkDriveList.Length - 1
                 If wkA = 0 Then
-                    wkMsg = "調査ドライブ:" & wkLog(wkA)
+                    wkMsg = "調査ドライブ:" & wkDriveList(wkA)
                 Else
-                    wkMsg = wkMsg & "," & wkLog(wkA)
+                    wkMsg = wkMsg & "," & wkDriveList(wkA)
                 End If
             Next
 
             PutLog(wkMsg, infSetting.bolPutLogFile)
             If wkExcept = True Then
-                Call StartFileListCSVEnumXD(infSetting, wkLog, wkParaXD, wkSize)
+                Call StartFileListCSVEnumXD(infSetting, wkDriveList, wkParaXD, wkSize)
             Else
-                Call StartFileListCSVEnum(infSetting, wkLog, wkParaExt, wkTopCount, _
+                Call StartFileListCSVEnum(infSetting, wkDriveList, wkParaExt, wkTopCount, _
                     wkSize, wkUTF8)
             End If
         End If
@@ -426,7 +425,7 @@ Module basFileListCSV
         Dim wkFName() As String = Nothing
 
         Dim infF As New basFile.pinfFile
-        Dim wkEnumFile, wkEnumFolder, wkEnumFolderS, wkEnumFolder_L As IEnumerable(Of String)
+        Dim wkEnumFolder, wkEnumFolderS, wkEnumFolder_L As IEnumerable(Of String)
 
         Dim wkComp As String = basComm.pGetComputerName
         Dim wkFileNum As Double = 0
@@ -562,7 +561,7 @@ Module basFileListCSV
                     'ディスク容量
                     wkBuff = wkBuff & vbTab & pKEY_DISK_TOTAL
                     '空き容量
-                    wkBuff = wkBuff & vbTab & pKEY_DISK_REE
+                    wkBuff = wkBuff & vbTab & pKEY_DISK_FREE
                     wkBuff = wkBuff & vbTab & wkDriveInfo.TotalSize.ToString
                     wkBuff = wkBuff & vbTab & wkDriveInfo.TotalFreeSpace.ToString
                     '作成日
@@ -629,7 +628,7 @@ Module basFileListCSV
                         wkFileNum = 0
                         wkSizeD = 0
                         'インデント2
-                        wkMsg = " フォルダ名     " & wkFolderName.ToString
+                        wkMsg = " フォルダ名     " & wkFolderName
                         PutLog(wkMsg, infSetting.bolPutLogFile)
                         'フォルダ数チェック用にDir命令
                         Try
@@ -675,9 +674,9 @@ Module basFileListCSV
                                             If wkFileNum = 0 Then
                                                 wkSizeD = 0
                                                 If bolSize = False Then
-                                                    wkMsg = " フォルダ名     " & basComm.pAddRightSpace(wkFolderNameS.ToString, 20) & " ファイル数:" & basComm.pAddLeftSpace(wkFileNum.ToString("#,##0"), 10)
+                                                    wkMsg = " フォルダ名     " & basComm.pAddRightSpace(wkFolderNameS, 20) & " ファイル数:" & basComm.pAddLeftSpace(wkFileNum.ToString("#,##0"), 10)
                                                 Else
-                                                    wkMsg = " フォルダ名     " & basComm.pAddRightSpace(wkFolderNameS.ToString, 20) & " ファイル数:" & basComm.pAddLeftSpace(wkFileNum.ToString("#,##0"), 10) & " ファイルサイズ:" & basComm.pAddLeftSpace(wkSizeD.ToString("#,##0"), 10)
+                                                    wkMsg = " フォルダ名     " & basComm.pAddRightSpace(wkFolderNameS, 20) & " ファイル数:" & basComm.pAddLeftSpace(wkFileNum.ToString("#,##0"), 10) & " ファイルサイズ:" & basComm.pAddLeftSpace(wkSizeD.ToString("#,##0"), 10)
                                                 End If
                                                 If bolTopCount = True Then
                                                     If bolSize = False Then
@@ -693,7 +692,7 @@ Module basFileListCSV
                                                 If bolTopCount = True Then
                                                     If bolSize = False Then
                                                         wkBuff = wkNow.ToString("yyyy/MM/dd") & vbTab & wkComp & vbTab & wkFolderNameS & vbTab & wkFileNum & vbTab & Now.ToString("yyyy/MM/dd HH:mm:ss") & vbTab & "1"
-                                                        wkMsg = " フォルダ名     " & basComm.pAddRightSpace(wkFolderNameS.ToString, 20) & " ファイル数:" & basComm.pAddLeftSpace(wkFileNum.ToString("#,##0"), 10)
+                                                        wkMsg = " フォルダ名     " & basComm.pAddRightSpace(wkFolderNameS, 20) & " ファイル数:" & basComm.pAddLeftSpace(wkFileNum.ToString("#,##0"), 10)
                                                     Else
                                                         For Each wkInfFile As System.IO.FileInfo In wkEnumFile_all
                                                             Try
@@ -707,15 +706,14 @@ Module basFileListCSV
                                                             End Try
                                                         Next wkInfFile
                                                         wkBuff = wkNow.ToString("yyyy/MM/dd") & vbTab & wkComp & vbTab & wkFolderNameS & vbTab & wkFileNum & vbTab & wkSizeD & vbTab & Now.ToString("yyyy/MM/dd HH:mm:ss") & vbTab & "1"
-                                                        wkMsg = " フォルダ名     " & basComm.pAddRightSpace(wkFolderNameS.ToString, 20) & " ファイル数:" & basComm.pAddLeftSpace(wkFileNum.ToString("#,##0"), 10) & " ファイルサイズ:" & basComm.pAddLeftSpace(wkSizeD.ToString("#,##0"), 10) & "   開始." & Format(Now, "HH:mm:ss")
+                                                        wkMsg = " フォルダ名     " & basComm.pAddRightSpace(wkFolderNameS, 20) & " ファイル数:" & basComm.pAddLeftSpace(wkFileNum.ToString("#,##0"), 10) & " ファイルサイズ:" & basComm.pAddLeftSpace(wkSizeD.ToString("#,##0"), 10) & "   開始." & Format(Now, "HH:mm:ss")
                                                     End If
                                                     wkSW.WriteLine(wkBuff)
                                                     PutLog(wkMsg, infSetting.bolPutLogFile)
                                                 Else
                                                     For Each wkInfFile As System.IO.FileInfo In wkEnumFile_all
-                                                        Dim dumFile As System.IO.FileInfo = wkInfFile
                                                         wkFlg = False
-                                                        infF = SetFileInfo(dumFile)
+                                                        infF = SetFileInfo(wkInfFile)
                                                         If wkParaExtLast = -1 Then
                                                             '拡張指定無し
                                                             wkFlg = True
@@ -757,7 +755,7 @@ Module basFileListCSV
                         wkDriveNumTotal = wkDriveNumTotal + wkFileNum
                         wkFileNumAll = wkFileNumAll + wkFileNum
                         If wkFileNumExt > 0 Then
-                            wkMsg = "   -拡張子指定  " & basComm.pAddRightSpace(wkFolderName.ToString, 20) & " ファイル数:" & basComm.pAddLeftSpace(wkFileNumExt.ToString("#,##0"), 10)
+                            wkMsg = "   -拡張子指定  " & basComm.pAddRightSpace(wkFolderName, 20) & " ファイル数:" & basComm.pAddLeftSpace(wkFileNumExt.ToString("#,##0"), 10)
                             PutLog(wkMsg, infSetting.bolPutLogFile)
                         End If
                         wkSizeF = wkSizeF + wkSizeD
@@ -832,7 +830,7 @@ Module basFileListCSV
         Dim wkFName() As String = Nothing
 
         Dim infF As New basFile.pinfFile
-        Dim wkEnumFile, wkEnumFolder, wkEnumFolderDup As IEnumerable(Of String)
+        Dim wkEnumFolder, wkEnumFolderDup As IEnumerable(Of String)
 
         Dim wkComp As String = basComm.pGetComputerName
         Dim wkFileNum As Double = 0
@@ -974,7 +972,7 @@ Module basFileListCSV
                         Try
                             If wkExcept = True Then
                                 wkFileNum = 0
-                                wkMsg = " 除外フォルダ名 " & basComm.pAddRightSpace(wkFolderName.ToString, 20)
+                                wkMsg = " 除外フォルダ名 " & basComm.pAddRightSpace(wkFolderName, 20)
                                 PutLog(wkMsg, infSetting.bolPutLogFile)
                             Else
                                 wkEnumFolderDup = _
@@ -1033,7 +1031,7 @@ Module basFileListCSV
                                     wkSizeF = wkSizeF + wkSizeD
                                 Next wkFolderNameDup
 
-                                wkMsg = " フォルダ名     " & basComm.pAddRightSpace(wkFolderName.ToString, 20) & " ファイル数:" & basComm.pAddLeftSpace(wkFileNumAll.ToString("#,##0"), 10) & "   開始." & Format(Now, "HH:mm:ss")
+                                wkMsg = " フォルダ名     " & basComm.pAddRightSpace(wkFolderName, 20) & " ファイル数:" & basComm.pAddLeftSpace(wkFileNumAll.ToString("#,##0"), 10) & "   開始." & Format(Now, "HH:mm:ss")
                                 PutLog(wkMsg, infSetting.bolPutLogFile)
 
 
@@ -1048,14 +1046,14 @@ Module basFileListCSV
 
                             End If
                         Catch ex As Exception
-                            wkMsg = " フォルダ名     " & basComm.pAddRightSpace(wkFolderName.ToString, 20) & " 処理エラー:" & ex.Message
+                            wkMsg = " フォルダ名     " & basComm.pAddRightSpace(wkFolderName, 20) & " 処理エラー:" & ex.Message
                         End Try
 
                         wkDriveNumTotal = wkDriveNumTotal + wkFileNumAll
                         wkSizeFT = wkSizeFT + wkSizeF
                     Next wkFolderName
                 Catch ex As Exception
-                    wkMsg = " フォルダ名     " & basComm.pAddRightSpace(wkFolderName.ToString, 20) & " 処理エラー:" & ex.Message
+                    wkMsg = " フォルダ名     " & basComm.pAddRightSpace(wkFolderName, 20) & " 処理エラー:" & ex.Message
                 End Try
                 If bolSize = False Then
                     wkMsg = "ドライブ名 :" & strDriveList(wkDrive) & " ファイル数:" & wkDriveNumTotal.ToString("#,##0")
@@ -1189,7 +1187,7 @@ Module basFileListCSV
             (infSetting.intDeleteNum) * -1, Now), "yyyyMMdd"))
         Dim wkPath() As String = Nothing
         Dim wkPath_L As String = ""
-        Dim wkPowsP1 As Integer = 0
+        Dim wkPos As Integer = 0
         Dim wkA As Integer = 0
         Dim wkStr() As String = Nothing
         Dim wkLast As Integer = -1
@@ -1227,10 +1225,10 @@ Module basFileListCSV
                     ' as "logfilelistcsv_pc02_...", keeps its header. The text before "-" is then
                     ' not 8 characters long, so that file is never selected.
                     wkPath_L = wkPath_L.Replace(mFILE_LOG_HEADER.ToLower, "")
-                    wkPowsP1 = wkPath_L.IndexOf("-")
+                    wkPos = wkPath_L.IndexOf("-")
 
-                    If wkPowsP1 > -1 Then
-                        wkPath_L = wkPath_L.Substring(0, wkPowsP1)
+                    If wkPos > -1 Then
+                        wkPath_L = wkPath_L.Substring(0, wkPos)
                         ' Only an 8-character date part is compared. Shorter or longer text before
                         ' "-" keeps the file.
                         If wkPath_L.Length = 8 Then
@@ -1459,11 +1457,11 @@ Module basFileListCSV
 
         ' A multi-line message is split on CR, and LF is removed, so "a" & vbCrLf & "b" becomes
         ' two lines with the same timestamp.
-        wkMsg = strMsg.Split(Chr(13))
+        wkMsg = strMsg.Split(ControlChars.Cr)
 
         'ログ出力
         For wkSS = 0 To wkMsg.Length - 1
-            wkLog = wkDate & wkMsg(wkSS).Replace(Chr(10), "")
+            wkLog = wkDate & wkMsg(wkSS).Replace(vbLf, "")
             'コンソール出力
             System.Console.WriteLine(wkLog)
 
@@ -1474,17 +1472,10 @@ Module basFileListCSV
                 Catch ex As Exception
                     ' Only the first write failure in a call is reported. Later lines are still
                     ' attempted, and their errors are not shown.
-                    If wkErr = True Then
-                    Else
-                        If wkErr = True Then
-
-                        Else
-
-                            wkErr = True
-                            System.Console.WriteLine("ログファイル出力が失敗しました.")
-                            System.Console.WriteLine(" ERROR:" & ex.Message)
-                            wkErr = True
-                        End If
+                    If wkErr = False Then
+                        wkErr = True
+                        System.Console.WriteLine("ログファイル出力が失敗しました.")
+                        System.Console.WriteLine(" ERROR:" & ex.Message)
                     End If
                 End Try
             End If
@@ -1668,7 +1659,7 @@ Module basFileListCSV
                             ' For an empty top folder, /TOPCOUNT still writes a row with count 0
                             ' and flag "1".
                             wkFileNumAll = 0
-                            wkMsg = " フォルダ名     " & basComm.pAddRightSpace(wkFolder.ToString, 20) & " ファイル数:" & basComm.pAddLeftSpace(wkFileNumAll.ToString("#,##0"), 10) & "   開始." & Format(Now, "HH:mm:ss")
+                            wkMsg = " フォルダ名     " & basComm.pAddRightSpace(wkFolder, 20) & " ファイル数:" & basComm.pAddLeftSpace(wkFileNumAll.ToString("#,##0"), 10) & "   開始." & Format(Now, "HH:mm:ss")
                             PutLog(wkMsg, infSetting.bolPutLogFile)
                             If bolTopCount = True Then
                                 wkBuff = wkNow.ToString("yyyy/MM/dd") & vbTab & wkComp & vbTab & wkFolder & vbTab & wkFileNumAll & vbTab & Now.ToString("yyyy/MM/dd HH:mm:ss") & vbTab & "1"
@@ -1676,7 +1667,7 @@ Module basFileListCSV
                             End If
                         Else
                             wkFileNumAll = wkFName.Length
-                            wkMsg = " フォルダ名     " & basComm.pAddRightSpace(wkFolder.ToString, 20) & " ファイル数:" & basComm.pAddLeftSpace(wkFileNumAll.ToString("#,##0"), 10) & "   開始." & Format(Now, "HH:mm:ss")
+                            wkMsg = " フォルダ名     " & basComm.pAddRightSpace(wkFolder, 20) & " ファイル数:" & basComm.pAddLeftSpace(wkFileNumAll.ToString("#,##0"), 10) & "   開始." & Format(Now, "HH:mm:ss")
                             PutLog(wkMsg, infSetting.bolPutLogFile)
                             If bolTopCount = True Then
                                 wkBuff = wkNow.ToString("yyyy/MM/dd") & vbTab & wkComp & vbTab & wkFolder & vbTab & wkFileNumAll & vbTab & Now.ToString("yyyy/MM/dd HH:mm:ss") & vbTab & "1"
@@ -1719,7 +1710,7 @@ Module basFileListCSV
                     wkDriveNumTotal = wkDriveNumTotal + wkFileNumAll
                     wkDriveNum = wkDriveNum + wkFileNumAll
                     If wkFileNumExt > 0 Then
-                        wkMsg = "   -拡張子指定  " & basComm.pAddRightSpace(wkFolder.ToString, 20) & " ファイル数:" & basComm.pAddLeftSpace(wkFileNumExt.ToString("#,##0"), 10) & "   開始." & Format(Now, "HH:mm:ss")
+                        wkMsg = "   -拡張子指定  " & basComm.pAddRightSpace(wkFolder, 20) & " ファイル数:" & basComm.pAddLeftSpace(wkFileNumExt.ToString("#,##0"), 10) & "   開始." & Format(Now, "HH:mm:ss")
                         PutLog(wkMsg, infSetting.bolPutLogFile)
                     End If
                 Next wkFolder
