@@ -101,7 +101,7 @@ Public Class frmFileListCSVimport
 
   Private Sub CmdStart_Click(sender As Object, e As System.EventArgs) Handles CmdStart.Click
     Dim strMSG As String = ""
-    Dim ret As MsgBoxResult = MsgBoxResult.No
+    Dim ret As DialogResult = DialogResult.No
 
     If Me.TxtPath.Text.Length = 0 Then
       strMSG = "ファイルリストの格納フォルダが未設定です."
@@ -117,7 +117,7 @@ Public Class frmFileListCSVimport
 
     strMSG = "取込を開始します."
     ret = MessageBox.Show(Me, strMSG, "確認", MessageBoxButtons.YesNo, MessageBoxIcon.Question, MessageBoxDefaultButton.Button1)
-    If ret <> MsgBoxResult.Yes Then Exit Sub
+    If ret <> DialogResult.Yes Then Exit Sub
 
     Call pEnabledCommandBoutton(Me, False, False, True)
     Call pShowMessageLabel(Me, Me.lblMessage, True, "処理中です...")
@@ -511,8 +511,7 @@ Public Class frmFileListCSVimport
     Dim aryFile() As String = Nothing
     Dim strImportFile As String = ""
     Dim strImportFileName As String = ""
-    Dim aryStr As String = ""
-    Dim row As minfRow
+    Dim strLine As String = ""
     Dim strSQL As String = ""
 
     Dim cmd As New OleDbCommand
@@ -533,7 +532,7 @@ Public Class frmFileListCSVimport
 
     Dim dblSize As Double = 0 '格納されているファイルサイズ
     Dim dblFileCnt As Double = 0 'ファイル数
-    Dim dblIdx As Long = 0
+    Dim lngIdx As Long = 0
 
     Dim bolSQLSer As Boolean = Me.ChkSQLServer.Checked
     Dim bolChk As Boolean = False
@@ -634,7 +633,7 @@ Public Class frmFileListCSVimport
               End If
 
               strImportFile = aryFile(fileno)
-              strImportFileName = pGetFilePathName2FileNameNet((aryFile(fileno)))
+              strImportFileName = pGetFilePathName2FileNameNet(aryFile(fileno))
               strImportFileName = strImportFileName.Replace("'", "’")
 
               Dim fsFile As Stream = New FileStream(strImportFile, FileMode.Open, FileAccess.Read, FileShare.ReadWrite)
@@ -645,15 +644,15 @@ Public Class frmFileListCSVimport
               ' LOG_FILELIST.ファイル数.
               Do
                 dblRowCount += 1
-                aryStr = srFile.ReadLine()
+                strLine = srFile.ReadLine()
 
                 If dblRowCount = 1 Then
                   'ヘッダーをスキップ
                 Else
                   ' Nothing compares equal to "" here, so the end-of-file read and blank lines add
                   ' nothing.
-                  If aryStr <> "" Then
-                    ary = aryStr.Split(Chr(&H9))
+                  If strLine <> "" Then
+                    ary = strLine.Split(ControlChars.Tab)
 
                     ' Thirteen columns mean a file-list row and six a folder-size row; lines with
                     ' any other count are passed over without a log entry.
@@ -826,8 +825,8 @@ Public Class frmFileListCSVimport
                         intErrCount += 1
                         If bolChk Then
                           srHistory.WriteLine(dblRowCount.ToString("#,##0"))
-                          srHistory.WriteLine("DataRow" & Chr(&H9) & aryStr)
-                          srHistory.WriteLine("Error  " & Chr(&H9) & ex.Message)
+                          srHistory.WriteLine("DataRow" & vbTab & strLine)
+                          srHistory.WriteLine("Error  " & vbTab & ex.Message)
                         End If
                       End Try
 
@@ -908,7 +907,7 @@ Public Class frmFileListCSVimport
                 If dblRowCount Mod 100 = 0 Then
                   Application.DoEvents()
                 End If
-              Loop While aryStr IsNot Nothing
+              Loop While strLine IsNot Nothing
               srFile.Close()
             Catch ex As Exception
               ' Any other error ends this file, and its list is closed. Only the first error of the
@@ -926,7 +925,7 @@ Public Class frmFileListCSVimport
               End If
               If bolChk Then
                 srHistory.WriteLine(intErrCount.ToString("#,##0"))
-                srHistory.WriteLine("Error  " & Chr(&H9) & ex.Message)
+                srHistory.WriteLine("Error  " & vbTab & ex.Message)
               End If
             End Try
 
@@ -944,7 +943,7 @@ Public Class frmFileListCSVimport
               If bolSQLSer = True Then
                 ' On SQL Server, AUTO_ID is supplied as the current maximum plus one; with Access
                 ' the column is left out of the insert.
-                dblIdx = 0
+                lngIdx = 0
                 strSQL = "Select"
                 strSQL &= " MAX(AUTO_ID) as mAUTO_ID"
                 strSQL &= " From LOG_FILELIST"
@@ -954,10 +953,10 @@ Public Class frmFileListCSVimport
                 If dataReader.HasRows = False Then
                 Else
                   dataReader.Read()
-                  dblIdx = pIn2Number(dataReader.Item("mAUTO_ID"))
+                  lngIdx = pIn2Number(dataReader.Item("mAUTO_ID"))
                 End If
                 dataReader.Close()
-                dblIdx += 1
+                lngIdx += 1
               End If
               Try
                 strSQL = " InSert Into LOG_FILELIST ( "
@@ -982,7 +981,7 @@ Public Class frmFileListCSVimport
                 strSQL &= " ,?"
                 strSQL &= " , " & infFile.Size.ToString
                 If bolSQLSer Then
-                  strSQL &= " , " & dblIdx
+                  strSQL &= " , " & lngIdx
                 End If
                 strSQL &= " ) "
 
