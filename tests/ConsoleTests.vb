@@ -1,7 +1,7 @@
 Imports System.Text.RegularExpressions
 
 ''' <summary>
-''' The console lister's jobs, each run as a user runs it, then the rules they rest on.
+''' The console lister run as a user runs it, with each of its arguments and settings, then the rules they rest on.
 ''' </summary>
 Public Class ConsoleTests
     Private Shared Function Names(rows As String()()) As String()

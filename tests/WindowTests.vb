@@ -2,7 +2,7 @@ Imports System.Drawing
 Imports System.Windows.Forms
 
 ''' <summary>
-''' The import window's jobs, through the form as the program builds it.
+''' The import window's folder, settings and Explorer buttons, through the form as the program builds it.
 ''' </summary>
 <Collection("window")>
 Public Class WindowTests

@@ -1001,7 +1001,6 @@ Module basFileListCSV
 
                                         Dim wkInfFolderDup As IEnumerable(Of String)
                                         Try
-                                            wkInfFolderDup = Nothing
                                             wkInfFolderDup = IO.Directory.EnumerateFiles(wkFolderNameDup, _
                                                 "*", System.IO.SearchOption.AllDirectories)
 

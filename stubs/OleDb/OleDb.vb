@@ -88,9 +88,8 @@ Namespace Global.System.Data.OleDb
         End Function
 
         Public Function AddWithValue(name As String, value As Object) As OleDbParameter
-            Dim wkParam = Add(name, OleDbType.Date)
-            wkParam.Value = value
-            Return wkParam
+            Items.Add(New OleDbParameter With {.Value = value})
+            Return Items.Last()
         End Function
     End Class
 
