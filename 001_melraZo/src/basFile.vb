@@ -122,7 +122,14 @@ Module basFile
     Public Function pGetFileInfo(ByVal strFile As String, ByVal bolVersion As Boolean, _
         Optional ByVal bolFolderTop As Boolean = False) As pinfFile
 
-        Dim objF As New System.IO.FileInfo(strFile)
+        Return pGetFileInfo(New System.IO.FileInfo(strFile), bolFolderTop)
+    End Function
+
+    ''' <summary>
+    ''' The details of a file whose FileInfo is already at hand, such as one a folder enumeration
+    ''' gave, so it is not looked up again.
+    ''' </summary>
+    Public Function pGetFileInfo(ByVal objF As System.IO.FileInfo, ByVal bolFolderTop As Boolean) As pinfFile
         Dim infF As New pinfFile
         Dim wkRoot As String = ""
         Dim wkBelow As String = ""

@@ -805,7 +805,7 @@ Module basFileListCSV
     ''' </summary>
     Private Function SetFileInfo(ByVal objF As System.IO.FileInfo) As basFile.pinfFile
 
-        Return basFile.pGetFileInfo(objF.FullName, False, True)
+        Return basFile.pGetFileInfo(objF, True)
 
     End Function
     ''' <summary>
